@@ -39,7 +39,7 @@ Public Class Form1
 
         'Apaga o arquivo se existir
         If File.Exists(Application.StartupPath & "\InfoWuala.txt") Then
-            File.Delete(Application.StartupPath & "\Infowuala.txt")
+            File.Delete(Application.StartupPath & "\InfoWuala.txt")
         End If
 
         'Grava as informações no TXT

@@ -14,7 +14,7 @@ Public Class Form1
             Me.Visible = False
 
             'Eu exijo que o nome do executável seja o mesmo que o do script - para poder trabalhar com o caminho como referência
-            Dim scriptExecutableName() As String = Application.ExecutablePath.Split("\")
+            Dim scriptExecutableName() As String = Application.ExecutablePath.Split(IO.Path.DirectorySeparatorChar)
             ' The executable name, uppercased and without ".EXE", names the script folder beside
             ' it, e.g. "C:\Inst\MyScripts.exe" gives "MYSCRIPTS".
             scriptName = scriptExecutableName(scriptExecutableName.Length - 1).ToUpper.Replace(".EXE", String.Empty)

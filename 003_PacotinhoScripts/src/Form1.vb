@@ -119,7 +119,7 @@ Partial Public Class Form1
                     ' 160 are listed. A normal space does not match.
                     If Subdir.Name.ToLower.Contains("scripts" & Chr(160)) = True Then
                         lv1.Items.Add(Subdir.Name)
-                        lista.Add(Subdir.Name)
+                        lista.Add(Subdir.Name & "|" & Subdir.Name & ".exe")
                     End If
                 Next
 
@@ -411,7 +411,7 @@ Partial Public Class Form1
                     Threading.Thread.Sleep(300)
                     ' Removing " (x86)" makes a 32-bit process target the 64-bit folder. For
                     ' example, "C:\Program Files (x86)" becomes "c:\program files".
-                    Shell(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles).ToLower.Replace(" (x86)", String.Empty) & _
+                    Process.Start(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles).ToLower.Replace(" (x86)", String.Empty) & _
                           "\Freedom Scientific\jaws\" & versao & "\jfw.exe")
                 Catch ex As Exception
                     MsgBox(ex.ToString)

@@ -1,0 +1,261 @@
+Imports System.Collections.Generic
+Imports System.IO
+Imports System.Threading
+Imports Xunit
+
+''' <summary>003: a janela principal e o diálogo de configurações, com o Jet, o WMI e o JAWS
+''' stand-ins. Os programas registrados são scripts que deixam em rastro.txt os argumentos.</summary>
+Public Class Pacotinho
+    Inherits Teste
+
+    Private Const Usuario As String = "usuario@correio.example2505"
+    Private ReadOnly exe As String = Copiar("003_PacotinhoScripts", "PacotinhoScripts")
+    Private ReadOnly banco As String = Path.Combine(Pasta, "Config.tal")
+    Private ReadOnly arquivoRastro As String = Path.Combine(Pasta, "rastro.txt")
+
+    Private Function Abrir() As Process
+        Dim p As Process = IniciarExe(exe, Usuario)
+        Assert.True(Janela("^Instalador de aplicativos$"))
+        Thread.Sleep(1500)
+        Return p
+    End Function
+
+    ' A primeira execução cria o Config.tal; os programas são registrados depois nele.
+    Private Sub Preparar(ByVal ParamArray programas() As String)
+        Dim p As Process = Abrir()
+        Teclas("alt+s")
+        Fim(p)
+        For i As Integer = 0 To programas.Length - 1 Step 2
+            Sql("insert into Aplicativos (Nome, Path, Parametro) values (?, ?, ?)", programas(i), Programa(Pasta, programas(i)), programas(i + 1))
+        Next
+    End Sub
+
+    Private Function Programa(ByVal pasta As String, ByVal nome As String) As String
+        File.WriteAllText(Path.Combine(pasta, nome & ".exe"), "#!/bin/sh" & vbLf & "echo """ & nome & ":$*"" >> """ & arquivoRastro & """" & vbLf)
+        Executar("chmod", "+x", Path.Combine(pasta, nome & ".exe"))
+        Return nome & ".exe"
+    End Function
+
+    Private Function Sql(ByVal comando As String, ByVal ParamArray valores() As Object) As List(Of String)
+        Return Consultar(banco, comando, valores)
+    End Function
+
+    Private Function Rastro() As String()
+        Return If(File.Exists(arquivoRastro), File.ReadAllLines(arquivoRastro), New String() {})
+    End Function
+
+    Private Sub AbrirConfig()
+        Teclas("ctrl+o")
+        Assert.True(Janela("de acesso$"))
+        Digitar("batatafrita248")
+        Teclas("Return")
+        Assert.True(Janela(" - Configura"))
+        Thread.Sleep(1000)
+    End Sub
+
+    ' Salvar mostra "Configurações salvas com êxito."; o OK a fecha.
+    Private Sub Salvar()
+        Teclas("alt+s")
+        Assert.True(Janela("^OK$"))
+        Teclas("Return")
+    End Sub
+
+    <Fact>
+    Public Sub Sem_Jaws_cria_o_Config_avisa_e_termina()
+        Dim p As Process = IniciarExe(exe, Usuario)
+        Assert.True(Janela("^OK$"))
+        Teclas("Return")
+        Assert.Equal(0, Fim(p))
+        Assert.Equal({"Instalador de aplicativos|Selecione um aplicativo|&Instalar|Processo concluído com êxito|1|1|0"}, Sql("select * from Config"))
+    End Sub
+
+    <Fact>
+    Public Sub Outro_argumento_termina_sem_criar_nada()
+        Jaws("2020", "ptb")
+        Assert.Equal(0, Fim(IniciarExe(exe, "outro@correio.example2505")))
+        Assert.False(File.Exists(banco))
+    End Sub
+
+    <Fact>
+    Public Sub Com_Jaws_abre_a_janela_e_Sair_termina()
+        Jaws("2020", "ptb")
+        Dim p As Process = Abrir()
+        Assert.True(Janela("^&Instalar$"))
+        Teclas("alt+s")
+        Assert.Equal(0, Fim(p))
+    End Sub
+
+    <Fact>
+    Public Sub Com_caixas_roda_os_marcados_e_a_pasta_de_scripts_e_mostra_a_mensagem_final()
+        Jaws("2020", "ptb")
+        Preparar("prog1", "--abc", "prog2", "")
+        Dim scripts As String = "SCRIPTS" & ChrW(160) & "TESTE"
+        Directory.CreateDirectory(Path.Combine(Pasta, scripts))
+        File.WriteAllText(Path.Combine(Pasta, scripts, "a.jss"), "a")
+        Copiar("002_iScripts", "iScripts", scripts)
+        Dim p As Process = Abrir()
+
+        ' Nada marcado: Instalar está desligado.
+        Teclas("alt+i")
+        Thread.Sleep(1500)
+        Assert.Empty(Rastro())
+        Teclas("space", "Down", "space", "Down", "space", "alt+i")
+        Assert.True(Janela("^OK$"))
+        Assert.Equal({"prog1:--abc", "prog2:"}, Rastro())
+        Assert.Equal("a", File.ReadAllText(Path.Combine(Casa, "Freedom Scientific", "Jaws", "2020", "settings", "ptb", "a.jss")))
+        Assert.False(p.HasExited)
+        Teclas("Return")
+        Assert.Equal(0, Fim(p))
+    End Sub
+
+    <Fact>
+    Public Sub Com_mensagem_asterisco_Sim_reinicia_o_Jaws()
+        Dim antigo As Process = Jaws("2020", "ptb")
+        Preparar("prog1", "")
+        Sql("update Config set msgFinal = ?", "*")
+        Dim p As Process = Abrir()
+        Teclas("space", "alt+i")
+        Assert.True(Janela("^Yes$"))
+        Teclas("Return")
+        Assert.Equal(0, Fim(p))
+        Assert.True(Esperar(Function() Not Vivo(antigo.Id)), "o jfw antigo segue vivo")
+        Assert.True(Esperar(Function() Process.GetProcessesByName("jfw").Any(Function(j) j.Id <> antigo.Id AndAlso Vivo(j.Id))), "nenhum jfw novo")
+    End Sub
+
+    <Fact>
+    Public Sub Modo_simples_com_Remover_roda_tira_o_item_e_seleciona_o_seguinte()
+        Jaws("2020", "ptb")
+        Preparar("prog1", "-1", "prog2", "", "prog3", "")
+        Sql("update Config set Caixas = ?", "0")
+        Dim p As Process = Abrir()
+        Teclas("Return")
+        Assert.True(Esperar(Function() Rastro().Length = 1))
+        Teclas("Return")
+        Assert.True(Esperar(Function() Rastro().Length = 2))
+        Assert.False(p.HasExited)
+        ' O último item que sai encerra o programa.
+        Teclas("Return")
+        Assert.Equal(0, Fim(p))
+        Assert.True(Esperar(Function() Rastro().Length = 3))
+        Assert.Equal({"prog1:-1", "prog2:", "prog3:"}, Rastro())
+    End Sub
+
+    <Fact>
+    Public Sub Codigo_errado_nega_o_acesso()
+        Jaws("2020", "ptb")
+        Dim p As Process = Abrir()
+        Teclas("ctrl+o")
+        Assert.True(Janela("de acesso$"))
+        Digitar("errado")
+        Teclas("Return")
+        Assert.True(Esperar(Function() Xdotool("search", "--name", "de acesso$").Trim() = String.Empty))
+        Assert.True(Janela("^OK$"))
+        Teclas("Return")
+        Assert.False(Janela(" - Configura", 3))
+        Teclas("alt+s")
+        Assert.Equal(0, Fim(p))
+    End Sub
+
+    <Fact>
+    Public Sub Geral_salva_titulo_e_botao_no_Config_e_na_janela()
+        Jaws("2020", "ptb")
+        Dim p As Process = Abrir()
+        AbrirConfig()
+        ' Título vazio: Salvar fica desligado.
+        Teclas("Tab", "BackSpace", "alt+s")
+        Assert.False(Janela("^OK$", 3))
+        Digitar("Meu instalador")
+        Teclas("Tab", "Tab")
+        Digitar("&Rodar")
+        Salvar()
+        Assert.Equal({"Meu instalador|&Rodar"}, Sql("select Titulo, NomeBotao from Config"))
+        Assert.True(Janela("^Meu instalador$"))
+        Assert.True(Janela("^&Rodar$"))
+        Teclas("alt+f", "alt+s")
+        Assert.Equal(0, Fim(p))
+    End Sub
+
+    <Fact>
+    Public Sub Subpasta_leva_os_programas_para_Aplicativos_e_os_traz_de_volta()
+        Jaws("2020", "ptb")
+        Preparar("prog1", "")
+        Dim p As Process = Abrir()
+        AbrirConfig()
+        Teclas("Tab", "Tab", "Tab", "Tab", "Tab", "Tab", "Tab", "space")
+        Salvar()
+        Assert.True(File.Exists(Path.Combine(Pasta, "Aplicativos", "prog1.exe")))
+        Assert.False(File.Exists(Path.Combine(Pasta, "prog1.exe")))
+        Assert.Equal({"Aplicativos\prog1.exe"}, Sql("select Path from Aplicativos"))
+
+        ' Depois de salvar, o foco volta ao título.
+        Teclas("Tab", "Tab", "Tab", "Tab", "Tab", "Tab", "space")
+        Salvar()
+        Assert.True(File.Exists(Path.Combine(Pasta, "prog1.exe")))
+        Assert.Equal({"prog1.exe"}, Sql("select Path from Aplicativos"))
+        Teclas("alt+f", "alt+s")
+        Assert.Equal(0, Fim(p))
+    End Sub
+
+    <Fact>
+    Public Sub Aplicativos_novo_editar_e_remover()
+        Jaws("2020", "ptb")
+        Dim area As String = Path.Combine(Casa, "Desktop")
+        Directory.CreateDirectory(area)
+        Programa(area, "novo1")
+        Programa(area, "novo2")
+        Dim p As Process = Abrir()
+        AbrirConfig()
+        Teclas("Right", "alt+n")
+        Assert.True(Janela("^Selecione um ou mais"))
+        Digitar("""novo1.exe"" ""novo2.exe""")
+        Teclas("Return")
+        Assert.True(Esperar(Function() Sql("select * from Aplicativos").Count = 2))
+        Assert.Equal({"novo1|novo1.exe|", "novo2|novo2.exe|"}, Sql("select * from Aplicativos order by Nome"))
+        Assert.True(File.Exists(Path.Combine(Pasta, "novo2.exe")))
+
+        ' O último inserido fica selecionado: Nome, Local e então Parâmetro.
+        Teclas("Tab", "Tab", "Tab")
+        Digitar("-p")
+        Salvar()
+        Assert.Equal({"-p"}, Sql("select Parametro from Aplicativos where Nome = ?", "novo2"))
+
+        Teclas("alt+r")
+        Assert.True(Janela("^Yes$"))
+        Teclas("Return")
+        Assert.True(Esperar(Function() Sql("select Nome from Aplicativos").Count = 1))
+        Assert.False(File.Exists(Path.Combine(Pasta, "novo2.exe")))
+
+        ' Um arquivo que já está lá é recusado.
+        Teclas("alt+n")
+        Assert.True(Janela("^Selecione um ou mais"))
+        Digitar("novo1.exe")
+        Teclas("Return")
+        Assert.True(Janela("^OK$"))
+        Teclas("Return")
+        Assert.Equal({"novo1"}, Sql("select Nome from Aplicativos"))
+
+        ' Na janela principal, novo1 está na lista e roda.
+        Teclas("alt+f", "space", "alt+i")
+        Assert.True(Janela("^OK$"))
+        Assert.Equal({"novo1:"}, Rastro())
+        Teclas("Return")
+        Assert.Equal(0, Fim(p))
+    End Sub
+
+    <Fact>
+    Public Sub Fechar_depois_de_editar_pergunta_e_Cancelar_nao_salva()
+        Jaws("2020", "ptb")
+        Dim p As Process = Abrir()
+        AbrirConfig()
+        Teclas("Tab")
+        Digitar("Outro")
+        Teclas("alt+f")
+        Assert.True(Janela("^Yes$"))
+        Teclas("Escape")
+        Assert.True(Esperar(Function() Xdotool("search", "--name", " - Configura").Trim() = String.Empty))
+        Assert.Equal({"Instalador de aplicativos"}, Sql("select Titulo from Config"))
+        Teclas("alt+s")
+        Assert.Equal(0, Fim(p))
+    End Sub
+
+End Class
