@@ -96,6 +96,11 @@ Public MustInherit Class Teste
         Return r
     End Function
 
+    ''' <summary>Espera a janela cujo nome casa com a expressão sumir.</summary>
+    Protected Shared Function SemJanela(ByVal nome As String) As Boolean
+        Return Esperar(Function() Xdotool("search", "--name", nome).Trim() = String.Empty)
+    End Function
+
     Protected Shared Sub Teclas(ByVal ParamArray teclas() As String)
         Thread.Sleep(300)
         Xdotool(New String() {"key", "--delay", "150"}.Concat(teclas).ToArray())

@@ -44,11 +44,16 @@ Public Class Pacotinho
         Return If(File.Exists(arquivoRastro), File.ReadAllLines(arquivoRastro), New String() {})
     End Function
 
-    Private Sub AbrirConfig()
+    ' Ctrl+O pede o código de acesso, digitado como o usuário o digita.
+    Private Sub DigitarCodigo(ByVal codigo As String)
         Teclas("ctrl+o")
         Assert.True(Janela("de acesso$"))
-        Digitar("batatafrita248")
+        Digitar(codigo)
         Teclas("Return")
+    End Sub
+
+    Private Sub AbrirConfig()
+        DigitarCodigo("batatafrita248")
         Assert.True(Janela(" - Configura"))
         Thread.Sleep(1000)
     End Sub
@@ -144,11 +149,8 @@ Public Class Pacotinho
     Public Sub Codigo_errado_nega_o_acesso()
         Jaws("2020", "ptb")
         Dim p As Process = Abrir()
-        Teclas("ctrl+o")
-        Assert.True(Janela("de acesso$"))
-        Digitar("errado")
-        Teclas("Return")
-        Assert.True(Esperar(Function() Xdotool("search", "--name", "de acesso$").Trim() = String.Empty))
+        DigitarCodigo("errado")
+        Assert.True(SemJanela("de acesso$"))
         Assert.True(Janela("^OK$"))
         Teclas("Return")
         Assert.False(Janela(" - Configura", 3))
@@ -252,7 +254,7 @@ Public Class Pacotinho
         Teclas("alt+f")
         Assert.True(Janela("^Yes$"))
         Teclas("Escape")
-        Assert.True(Esperar(Function() Xdotool("search", "--name", " - Configura").Trim() = String.Empty))
+        Assert.True(SemJanela(" - Configura"))
         Assert.Equal({"Instalador de aplicativos"}, Sql("select Titulo from Config"))
         Teclas("alt+s")
         Assert.Equal(0, Fim(p))

@@ -14,8 +14,8 @@ Module Wmi
             Dim processos As New List(Of ProcessoWmi)
             For Each p As Process In Process.GetProcesses()
                 Try
-                    processos.Add(New ProcessoWmi With {.Name = IO.Path.GetFileName(p.MainModule.FileName),
-                                                        .ExecutablePath = p.MainModule.FileName.Replace("/", "\")})
+                    Dim exe As String = p.MainModule.FileName
+                    processos.Add(New ProcessoWmi With {.Name = IO.Path.GetFileName(exe), .ExecutablePath = exe.Replace("/", "\")})
                 Catch ex As Exception
                     ' Processo sem executável legível (do núcleo, ou já terminado).
                 End Try
