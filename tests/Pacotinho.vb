@@ -129,8 +129,13 @@ Public Class Pacotinho
 
     <Fact>
     Public Sub Modo_simples_com_Remover_roda_tira_o_item_e_seleciona_o_seguinte()
-        Jaws("2020", "ptb")
-        Preparar("prog1", "-1", "prog2", "", "prog3", "")
+        Jaws("2021", "enu")
+        Preparar("prog1", "-1", "prog2", "")
+        ' A pasta de scripts recebe a versão do JAWS, como no modo com caixas.
+        Dim scripts As String = "SCRIPTS" & ChrW(160) & "WORD"
+        Directory.CreateDirectory(Path.Combine(Pasta, scripts))
+        File.WriteAllText(Path.Combine(Pasta, scripts, "w.jss"), "w")
+        Copiar("002_iScripts", "iScripts", scripts)
         Sql("update Config set Caixas = ?", "0")
         Dim p As Process = Abrir()
         Teclas("Return")
@@ -141,8 +146,9 @@ Public Class Pacotinho
         ' O último item que sai encerra o programa.
         Teclas("Return")
         Assert.Equal(0, Fim(p))
-        Assert.True(Esperar(Function() Rastro().Length = 3))
-        Assert.Equal({"prog1:-1", "prog2:", "prog3:"}, Rastro())
+        Dim instalado As String = Path.Combine(Casa, "Freedom Scientific", "Jaws", "2021", "settings", "enu", "w.jss")
+        Assert.True(Esperar(Function() File.Exists(instalado)))
+        Assert.Equal({"prog1:-1", "prog2:"}, Rastro())
     End Sub
 
     <Fact>
@@ -180,20 +186,35 @@ Public Class Pacotinho
     <Fact>
     Public Sub Subpasta_leva_os_programas_para_Aplicativos_e_os_traz_de_volta()
         Jaws("2020", "ptb")
-        Preparar("prog1", "")
+        Preparar("prog1", "", "prog2", "")
         Dim p As Process = Abrir()
         AbrirConfig()
         Teclas("Tab", "Tab", "Tab", "Tab", "Tab", "Tab", "Tab", "space")
         Salvar()
         Assert.True(File.Exists(Path.Combine(Pasta, "Aplicativos", "prog1.exe")))
         Assert.False(File.Exists(Path.Combine(Pasta, "prog1.exe")))
-        Assert.Equal({"Aplicativos\prog1.exe"}, Sql("select Path from Aplicativos"))
+        Assert.Equal({"Aplicativos\prog1.exe", "Aplicativos\prog2.exe"}, Sql("select Path from Aplicativos order by Nome"))
 
         ' Depois de salvar, o foco volta ao título.
         Teclas("Tab", "Tab", "Tab", "Tab", "Tab", "Tab", "space")
         Salvar()
         Assert.True(File.Exists(Path.Combine(Pasta, "prog1.exe")))
-        Assert.Equal({"prog1.exe"}, Sql("select Path from Aplicativos"))
+        Assert.Equal({"prog1.exe", "prog2.exe"}, Sql("select Path from Aplicativos order by Nome"))
+        Teclas("Tab", "Tab", "Tab", "Tab", "Tab", "Tab", "space")
+        Salvar()
+        Teclas("alt+f", "alt+s")
+        Assert.Equal(0, Fim(p))
+
+        ' Na volta, os programas da subpasta seguem na lista; Remover apaga o arquivo de lá.
+        p = Abrir()
+        Assert.Equal(2, Sql("select Nome from Aplicativos").Count)
+        AbrirConfig()
+        Teclas("Right", "alt+r")
+        Assert.True(Janela("^Yes$"))
+        Teclas("Return")
+        Assert.True(Esperar(Function() Sql("select Nome from Aplicativos").Count = 1))
+        Assert.False(File.Exists(Path.Combine(Pasta, "Aplicativos", "prog1.exe")))
+        Assert.True(File.Exists(Path.Combine(Pasta, "Aplicativos", "prog2.exe")))
         Teclas("alt+f", "alt+s")
         Assert.Equal(0, Fim(p))
     End Sub

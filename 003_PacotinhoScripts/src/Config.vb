@@ -46,7 +46,7 @@ Public Class Config
         ' name locates the database row.
         Dim aps As String = lista.Item(item)
         Dim total As Integer = lista.Count
-        Dim appResult As String = aps.Split("|")(1)
+        Dim appResult As String = Application.StartupPath & "\" & aps.Split("|")(1)
         If File.Exists(appResult) Then
             File.Delete(appResult)
         End If

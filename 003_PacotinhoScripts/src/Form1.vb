@@ -91,7 +91,7 @@ Partial Public Class Form1
                 reader = comand.ExecuteReader
                 While reader.Read()
                     Dim item As New ListViewItem
-                    If File.Exists(reader(1)) Then
+                    If File.Exists(Application.StartupPath & "\" & reader(1)) Then
                         item.Text = reader(0)
                         .Items.Add(item)
                         Dim x As String = reader(0) & "|" & reader(1)
@@ -119,7 +119,7 @@ Partial Public Class Form1
                     ' 160 are listed. A normal space does not match.
                     If Subdir.Name.ToLower.Contains("scripts" & Chr(160)) = True Then
                         lv1.Items.Add(Subdir.Name)
-                        lista.Add(Subdir.Name & "|" & Subdir.Name & ".exe")
+                        lista.Add(Subdir.Name & "|" & Subdir.Name & ".exe|" & jfw)
                     End If
                 Next
 
