@@ -36,6 +36,14 @@ Public Class Pacotinho
         Return nome & ".exe"
     End Function
 
+    ' A pasta "SCRIPTS" & ChrW(160) & nome com a.jss ("a"), ao lado do exe de 002 com o mesmo nome.
+    Private Sub PastaDeScripts(ByVal nome As String)
+        Dim scripts As String = "SCRIPTS" & ChrW(160) & nome
+        Directory.CreateDirectory(Path.Combine(Pasta, scripts))
+        File.WriteAllText(Path.Combine(Pasta, scripts, "a.jss"), "a")
+        Copiar("002_iScripts", "iScripts", scripts)
+    End Sub
+
     Private Function Sql(ByVal comando As String, ByVal ParamArray valores() As Object) As List(Of String)
         Return Consultar(banco, comando, valores)
     End Function
@@ -94,10 +102,7 @@ Public Class Pacotinho
     Public Sub Com_caixas_roda_os_marcados_e_a_pasta_de_scripts_e_mostra_a_mensagem_final()
         Jaws("2020", "ptb")
         Preparar("prog1", "--abc", "prog2", "")
-        Dim scripts As String = "SCRIPTS" & ChrW(160) & "TESTE"
-        Directory.CreateDirectory(Path.Combine(Pasta, scripts))
-        File.WriteAllText(Path.Combine(Pasta, scripts, "a.jss"), "a")
-        Copiar("002_iScripts", "iScripts", scripts)
+        PastaDeScripts("TESTE")
         Dim p As Process = Abrir()
 
         ' Nada marcado: Instalar está desligado.
@@ -132,10 +137,7 @@ Public Class Pacotinho
         Jaws("2021", "enu")
         Preparar("prog1", "-1", "prog2", "")
         ' A pasta de scripts recebe a versão do JAWS, como no modo com caixas.
-        Dim scripts As String = "SCRIPTS" & ChrW(160) & "WORD"
-        Directory.CreateDirectory(Path.Combine(Pasta, scripts))
-        File.WriteAllText(Path.Combine(Pasta, scripts, "w.jss"), "w")
-        Copiar("002_iScripts", "iScripts", scripts)
+        PastaDeScripts("WORD")
         Sql("update Config set Caixas = ?", "0")
         Dim p As Process = Abrir()
         Teclas("Return")
@@ -146,7 +148,7 @@ Public Class Pacotinho
         ' O último item que sai encerra o programa.
         Teclas("Return")
         Assert.Equal(0, Fim(p))
-        Dim instalado As String = Path.Combine(Casa, "Freedom Scientific", "Jaws", "2021", "settings", "enu", "w.jss")
+        Dim instalado As String = Path.Combine(Casa, "Freedom Scientific", "Jaws", "2021", "settings", "enu", "a.jss")
         Assert.True(Esperar(Function() File.Exists(instalado)))
         Assert.Equal({"prog1:-1", "prog2:"}, Rastro())
     End Sub
