@@ -88,12 +88,36 @@ Public MustInherit Class Teste
         Return Executar("xdotool", argumentos)
     End Function
 
-    ''' <summary>Espera uma janela cujo nome casa com a expressão (ASCII) dada.</summary>
+    ''' <summary>Espera o foco numa janela cujo nome casa com a expressão (ASCII) dada: a janela com o
+    ''' foco, que é também a ativa do openbox (o Mono só ativa um form quando ela muda), é ela ou a
+    ''' contém (xwininfo -tree lista a janela e as de dentro). Só então o teclado chega a ela.</summary>
     Protected Shared Function Janela(ByVal nome As String, Optional ByVal segundos As Integer = 30) As Boolean
-        Dim r = Esperar(Function() Xdotool("search", "--name", nome).Trim() <> String.Empty, segundos)
-        ' A janela existe antes de estar pronta para o teclado.
-        If r Then Thread.Sleep(700)
-        Return r
+        Return Esperar(Function()
+                           Dim foco As String = Xdotool("getwindowfocus").Trim()
+                           If foco <> Xdotool("getactivewindow").Trim() Then Return False
+                           Dim arvore As String = Executar("xwininfo", "-tree", "-id", foco)
+                           Return Xdotool("search", "--name", nome).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Any(
+                               Function(id) arvore.Contains("0x" & Convert.ToString(CLng(id), 16) & " "))
+                       End Function, segundos)
+    End Function
+
+    ''' <summary>Espera uma janela cujo nome casa com a expressão existir, com o foco ou sem ele.</summary>
+    Protected Shared Function Existe(ByVal nome As String, Optional ByVal segundos As Integer = 30) As Boolean
+        Return Esperar(Function() Xdotool("search", "--name", nome).Trim() <> String.Empty, segundos)
+    End Function
+
+    ''' <summary>Depois de um diálogo fechar, espera ficar uma só janela com o título dado (a de baixo;
+    ''' as caixas de mensagem levam o mesmo título) e a ativa, como o usuário que clica nela: o Mono
+    ''' só devolve o foco ao dono do diálogo, e o das configurações às vezes não tem. Então espera o
+    ''' foco nela.</summary>
+    Protected Shared Function Voltar(ByVal titulo As String) As Boolean
+        Dim ids() As String = Nothing
+        If Not Esperar(Function()
+                           ids = Xdotool("search", "--name", titulo).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                           Return ids.Length = 1
+                       End Function) Then Return False
+        Xdotool("windowactivate", ids(0))
+        Return Janela(titulo)
     End Function
 
     ''' <summary>Espera a janela cujo nome casa com a expressão sumir.</summary>
@@ -102,12 +126,10 @@ Public MustInherit Class Teste
     End Function
 
     Protected Shared Sub Teclas(ByVal ParamArray teclas() As String)
-        Thread.Sleep(300)
         Xdotool(New String() {"key", "--delay", "150"}.Concat(teclas).ToArray())
     End Sub
 
     Protected Shared Sub Digitar(ByVal texto As String)
-        Thread.Sleep(300)
         Xdotool("type", "--delay", "30", "--", texto)
     End Sub
 

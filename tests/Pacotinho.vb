@@ -9,14 +9,15 @@ Public Class Pacotinho
     Inherits Teste
 
     Private Const Usuario As String = "usuario@correio.example2505"
+    Private Const Principal As String = "^Instalador de aplicativos$"
+    Private Const Configuracoes As String = " - Configura"
     Private ReadOnly exe As String = Copiar("003_PacotinhoScripts", "PacotinhoScripts")
     Private ReadOnly banco As String = Path.Combine(Pasta, "Config.tal")
     Private ReadOnly arquivoRastro As String = Path.Combine(Pasta, "rastro.txt")
 
     Private Function Abrir() As Process
         Dim p As Process = IniciarExe(exe, Usuario)
-        Assert.True(Janela("^Instalador de aplicativos$"))
-        Thread.Sleep(1500)
+        Assert.True(Janela(Principal))
         Return p
     End Function
 
@@ -30,8 +31,10 @@ Public Class Pacotinho
         Next
     End Sub
 
+    ' Como um instalador, o programa não termina de imediato: com as caixas, o 003 chama
+    ' WaitForInputIdle logo que o inicia, e ela falha ("the process has exited") se ele já terminou.
     Private Function Programa(ByVal pasta As String, ByVal nome As String) As String
-        File.WriteAllText(Path.Combine(pasta, nome & ".exe"), "#!/bin/sh" & vbLf & "echo """ & nome & ":$*"" >> """ & arquivoRastro & """" & vbLf)
+        File.WriteAllText(Path.Combine(pasta, nome & ".exe"), "#!/bin/sh" & vbLf & "echo """ & nome & ":$*"" >> """ & arquivoRastro & """" & vbLf & "sleep 1" & vbLf)
         Executar("chmod", "+x", Path.Combine(pasta, nome & ".exe"))
         Return nome & ".exe"
     End Function
@@ -62,15 +65,22 @@ Public Class Pacotinho
 
     Private Sub AbrirConfig()
         DigitarCodigo("batatafrita248")
-        Assert.True(Janela(" - Configura"))
-        Thread.Sleep(1000)
+        Assert.True(Janela(Configuracoes))
     End Sub
 
-    ' Salvar mostra "Configurações salvas com êxito."; o OK a fecha.
+    ' Salvar mostra "Configurações salvas com êxito."; o OK a fecha e o foco volta às configurações.
     Private Sub Salvar()
         Teclas("alt+s")
         Assert.True(Janela("^OK$"))
         Teclas("Return")
+        Assert.True(SemJanela("^OK$"))
+        Assert.True(Voltar(Configuracoes))
+    End Sub
+
+    ' Fecha as configurações e volta à janela principal.
+    Private Sub FecharConfig(Optional ByVal titulo As String = Principal)
+        Teclas("alt+f")
+        Assert.True(Voltar(titulo))
     End Sub
 
     <Fact>
@@ -161,7 +171,8 @@ Public Class Pacotinho
         Assert.True(SemJanela("de acesso$"))
         Assert.True(Janela("^OK$"))
         Teclas("Return")
-        Assert.False(Janela(" - Configura", 3))
+        Assert.False(Existe(Configuracoes, 3))
+        Assert.True(Voltar(Principal))
         Teclas("alt+s")
         Assert.Equal(0, Fim(p))
     End Sub
@@ -173,15 +184,16 @@ Public Class Pacotinho
         AbrirConfig()
         ' Título vazio: Salvar fica desligado.
         Teclas("Tab", "BackSpace", "alt+s")
-        Assert.False(Janela("^OK$", 3))
+        Assert.False(Existe("^OK$", 3))
         Digitar("Meu instalador")
         Teclas("Tab", "Tab")
         Digitar("&Rodar")
         Salvar()
         Assert.Equal({"Meu instalador|&Rodar"}, Sql("select Titulo, NomeBotao from Config"))
-        Assert.True(Janela("^Meu instalador$"))
-        Assert.True(Janela("^&Rodar$"))
-        Teclas("alt+f", "alt+s")
+        Assert.True(Existe("^Meu instalador$"))
+        Assert.True(Existe("^&Rodar$"))
+        FecharConfig("^Meu instalador$")
+        Teclas("alt+s")
         Assert.Equal(0, Fim(p))
     End Sub
 
@@ -204,7 +216,8 @@ Public Class Pacotinho
         Assert.Equal({"prog1.exe", "prog2.exe"}, Sql("select Path from Aplicativos order by Nome"))
         Teclas("Tab", "Tab", "Tab", "Tab", "Tab", "Tab", "space")
         Salvar()
-        Teclas("alt+f", "alt+s")
+        FecharConfig()
+        Teclas("alt+s")
         Assert.Equal(0, Fim(p))
 
         ' Na volta, os programas da subpasta seguem na lista; Remover apaga o arquivo de lá.
@@ -217,7 +230,10 @@ Public Class Pacotinho
         Assert.True(Esperar(Function() Sql("select Nome from Aplicativos").Count = 1))
         Assert.False(File.Exists(Path.Combine(Pasta, "Aplicativos", "prog1.exe")))
         Assert.True(File.Exists(Path.Combine(Pasta, "Aplicativos", "prog2.exe")))
-        Teclas("alt+f", "alt+s")
+        Assert.True(SemJanela("^Yes$"))
+        Assert.True(Voltar(Configuracoes))
+        FecharConfig()
+        Teclas("alt+s")
         Assert.Equal(0, Fim(p))
     End Sub
 
@@ -239,6 +255,7 @@ Public Class Pacotinho
         Assert.True(File.Exists(Path.Combine(Pasta, "novo2.exe")))
 
         ' O último inserido fica selecionado: Nome, Local e então Parâmetro.
+        Assert.True(Voltar(Configuracoes))
         Teclas("Tab", "Tab", "Tab")
         Digitar("-p")
         Salvar()
@@ -251,6 +268,8 @@ Public Class Pacotinho
         Assert.False(File.Exists(Path.Combine(Pasta, "novo2.exe")))
 
         ' Um arquivo que já está lá é recusado.
+        Assert.True(SemJanela("^Yes$"))
+        Assert.True(Voltar(Configuracoes))
         Teclas("alt+n")
         Assert.True(Janela("^Selecione um ou mais"))
         Digitar("novo1.exe")
@@ -258,9 +277,11 @@ Public Class Pacotinho
         Assert.True(Janela("^OK$"))
         Teclas("Return")
         Assert.Equal({"novo1"}, Sql("select Nome from Aplicativos"))
+        Assert.True(Voltar(Configuracoes))
 
         ' Na janela principal, novo1 está na lista e roda.
-        Teclas("alt+f", "space", "alt+i")
+        FecharConfig()
+        Teclas("space", "alt+i")
         Assert.True(Janela("^OK$"))
         Assert.Equal({"novo1:"}, Rastro())
         Teclas("Return")
@@ -277,8 +298,9 @@ Public Class Pacotinho
         Teclas("alt+f")
         Assert.True(Janela("^Yes$"))
         Teclas("Escape")
-        Assert.True(SemJanela(" - Configura"))
+        Assert.True(SemJanela(Configuracoes))
         Assert.Equal({"Instalador de aplicativos"}, Sql("select Titulo from Config"))
+        Assert.True(Voltar(Principal))
         Teclas("alt+s")
         Assert.Equal(0, Fim(p))
     End Sub

@@ -84,7 +84,8 @@ Public Class Form1
     '--------------------------------------------------------------------------
     Private Sub FechaPrincipal()
 
-        Dim procs() As Process = System.Diagnostics.Process.GetProcesses
+        ' By name: under Mono, ProcessName throws for a listed process that has ended since.
+        Dim procs() As Process = System.Diagnostics.Process.GetProcessesByName("pacotinhoscripts")
         Dim Prcs As Process
 
         For Each Prcs In procs

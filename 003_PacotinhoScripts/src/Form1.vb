@@ -400,7 +400,8 @@ Partial Public Class Form1
                                MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
                 Try
 
-                    For Each Proc As Process In Process.GetProcesses
+                    ' By name: under Mono, ProcessName throws for a listed process that has ended since.
+                    For Each Proc As Process In Process.GetProcessesByName("jfw")
                         If Proc.ProcessName.ToLower = "jfw" Then
                             Proc.Kill()
                             Exit For
