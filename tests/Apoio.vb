@@ -88,6 +88,11 @@ Public MustInherit Class Teste
         Return Executar("xdotool", argumentos)
     End Function
 
+    ''' <summary>As janelas (ids do xdotool) cujo nome casa com a expressão dada.</summary>
+    Private Shared Function Janelas(ByVal nome As String) As String()
+        Return Xdotool("search", "--name", nome).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
     ''' <summary>Espera o foco numa janela cujo nome casa com a expressão (ASCII) dada: a janela com o
     ''' foco, que é também a ativa do openbox (o Mono só ativa um form quando ela muda), é ela ou a
     ''' contém (xwininfo -tree lista a janela e as de dentro). Só então o teclado chega a ela.</summary>
@@ -96,14 +101,13 @@ Public MustInherit Class Teste
                            Dim foco As String = Xdotool("getwindowfocus").Trim()
                            If foco <> Xdotool("getactivewindow").Trim() Then Return False
                            Dim arvore As String = Executar("xwininfo", "-tree", "-id", foco)
-                           Return Xdotool("search", "--name", nome).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Any(
-                               Function(id) arvore.Contains("0x" & Convert.ToString(CLng(id), 16) & " "))
+                           Return Janelas(nome).Any(Function(id) arvore.Contains("0x" & Convert.ToString(CLng(id), 16) & " "))
                        End Function, segundos)
     End Function
 
     ''' <summary>Espera uma janela cujo nome casa com a expressão existir, com o foco ou sem ele.</summary>
     Protected Shared Function Existe(ByVal nome As String, Optional ByVal segundos As Integer = 30) As Boolean
-        Return Esperar(Function() Xdotool("search", "--name", nome).Trim() <> String.Empty, segundos)
+        Return Esperar(Function() Janelas(nome).Length > 0, segundos)
     End Function
 
     ''' <summary>Depois de um diálogo fechar, espera ficar uma só janela com o título dado (a de baixo;
@@ -113,7 +117,7 @@ Public MustInherit Class Teste
     Protected Shared Function Voltar(ByVal titulo As String) As Boolean
         Dim ids() As String = Nothing
         If Not Esperar(Function()
-                           ids = Xdotool("search", "--name", titulo).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                           ids = Janelas(titulo)
                            Return ids.Length = 1
                        End Function) Then Return False
         Xdotool("windowactivate", ids(0))
@@ -122,7 +126,7 @@ Public MustInherit Class Teste
 
     ''' <summary>Espera a janela cujo nome casa com a expressão sumir.</summary>
     Protected Shared Function SemJanela(ByVal nome As String) As Boolean
-        Return Esperar(Function() Xdotool("search", "--name", nome).Trim() = String.Empty)
+        Return Esperar(Function() Janelas(nome).Length = 0)
     End Function
 
     Protected Shared Sub Teclas(ByVal ParamArray teclas() As String)
