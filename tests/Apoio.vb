@@ -35,8 +35,8 @@ Public MustInherit Class Teste
         Return exe
     End Function
 
-    Protected Function Iniciar(ByVal arquivo As String, ByVal argumentos As String, Optional ByVal ambiente As Dictionary(Of String, String) = Nothing) As Process
-        Dim info As New ProcessStartInfo(arquivo, argumentos) With {.UseShellExecute = False, .WorkingDirectory = Pasta}
+    Protected Function Iniciar(ByVal arquivo As String, ByVal argumentos As String, Optional ByVal ambiente As Dictionary(Of String, String) = Nothing, Optional ByVal pastaDeTrabalho As String = Nothing) As Process
+        Dim info As New ProcessStartInfo(arquivo, argumentos) With {.UseShellExecute = False, .WorkingDirectory = If(pastaDeTrabalho, Pasta)}
         info.EnvironmentVariables("MONO_IOMAP") = "all"
         info.EnvironmentVariables("XDG_CONFIG_HOME") = Casa
         info.EnvironmentVariables("HOME") = Casa
@@ -50,8 +50,8 @@ Public MustInherit Class Teste
         Return p
     End Function
 
-    Protected Function IniciarExe(ByVal exe As String, ByVal argumentos As String) As Process
-        Return Iniciar("mono", Aspas(exe) & " " & argumentos)
+    Protected Function IniciarExe(ByVal exe As String, ByVal argumentos As String, Optional ByVal pastaDeTrabalho As String = Nothing) As Process
+        Return Iniciar("mono", Aspas(exe) & " " & argumentos, pastaDeTrabalho:=pastaDeTrabalho)
     End Function
 
     Protected Shared Function Aspas(ByVal texto As String) As String
@@ -131,6 +131,11 @@ Public MustInherit Class Teste
 
     Protected Shared Sub Teclas(ByVal ParamArray teclas() As String)
         Xdotool(New String() {"key", "--delay", "150"}.Concat(teclas).ToArray())
+    End Sub
+
+    ''' <summary>Clica no ponto (x, y) da janela (um controle) cujo nome casa com a expressão.</summary>
+    Protected Shared Sub Clicar(ByVal nome As String, Optional ByVal x As Integer = 5, Optional ByVal y As Integer = 5)
+        Xdotool("mousemove", "--window", Janelas(nome).Single(), "--", x.ToString(), y.ToString(), "click", "1")
     End Sub
 
     Protected Shared Sub Digitar(ByVal texto As String)

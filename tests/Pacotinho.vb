@@ -15,8 +15,8 @@ Public Class Pacotinho
     Private ReadOnly banco As String = Path.Combine(Pasta, "Config.tal")
     Private ReadOnly arquivoRastro As String = Path.Combine(Pasta, "rastro.txt")
 
-    Private Function Abrir() As Process
-        Dim p As Process = IniciarExe(exe, Usuario)
+    Private Function Abrir(Optional ByVal pastaDeTrabalho As String = Nothing) As Process
+        Dim p As Process = IniciarExe(exe, Usuario, pastaDeTrabalho)
         Assert.True(Janela(Principal))
         Return p
     End Function
@@ -31,10 +31,8 @@ Public Class Pacotinho
         Next
     End Sub
 
-    ' Como um instalador, o programa não termina de imediato: com as caixas, o 003 chama
-    ' WaitForInputIdle logo que o inicia, e ela falha ("the process has exited") se ele já terminou.
     Private Function Programa(ByVal pasta As String, ByVal nome As String) As String
-        File.WriteAllText(Path.Combine(pasta, nome & ".exe"), "#!/bin/sh" & vbLf & "echo """ & nome & ":$*"" >> """ & arquivoRastro & """" & vbLf & "sleep 1" & vbLf)
+        File.WriteAllText(Path.Combine(pasta, nome & ".exe"), "#!/bin/sh" & vbLf & "echo """ & nome & ":$*"" >> """ & arquivoRastro & """" & vbLf)
         Executar("chmod", "+x", Path.Combine(pasta, nome & ".exe"))
         Return nome & ".exe"
     End Function
@@ -68,9 +66,10 @@ Public Class Pacotinho
         Assert.True(Janela(Configuracoes))
     End Sub
 
-    ' Salvar mostra "Configurações salvas com êxito."; o OK a fecha e o foco volta às configurações.
-    Private Sub Salvar()
-        Teclas("alt+s")
+    ' Salvar (Alt+S, ou um clique no botão) mostra "Configurações salvas com êxito."; o OK a fecha e
+    ' o foco volta às configurações.
+    Private Sub Salvar(Optional ByVal clicando As Boolean = False)
+        If clicando Then Clicar("^&Salvar$") Else Teclas("alt+s")
         Assert.True(Janela("^OK$"))
         Teclas("Return")
         Assert.True(SemJanela("^OK$"))
@@ -113,7 +112,8 @@ Public Class Pacotinho
         Jaws("2020", "ptb")
         Preparar("prog1", "--abc", "prog2", "")
         PastaDeScripts("TESTE")
-        Dim p As Process = Abrir()
+        ' Iniciado de outra pasta: os caminhos guardados são relativos à pasta do exe.
+        Dim p As Process = Abrir(Casa)
 
         ' Nada marcado: Instalar está desligado.
         Teclas("alt+i")
@@ -244,6 +244,8 @@ Public Class Pacotinho
         Directory.CreateDirectory(area)
         Programa(area, "novo1")
         Programa(area, "novo2")
+        ' A pasta de scripts na lista não atrapalha a atualização da janela principal.
+        PastaDeScripts("X")
         Dim p As Process = Abrir()
         AbrirConfig()
         Teclas("Right", "alt+n")
@@ -286,6 +288,75 @@ Public Class Pacotinho
         Assert.Equal({"novo1:"}, Rastro())
         Teclas("Return")
         Assert.Equal(0, Fim(p))
+    End Sub
+
+    <Fact>
+    Public Sub Modo_simples_salva_o_parametro_com_um_clique_e_roda_o_unico_programa()
+        Jaws("2020", "ptb")
+        Preparar("prog1", "")
+        Sql("update Config set Caixas = ?", "0")
+        Dim p As Process = Abrir()
+        AbrirConfig()
+        ' Lista, Nome, Local e então Parâmetro; o clique em Salvar leva o foco ao botão.
+        Teclas("Right", "Tab", "Tab", "Tab", "Tab")
+        Digitar("-x")
+        Salvar(clicando:=True)
+        Assert.Equal({"-x"}, Sql("select Parametro from Aplicativos"))
+        ' A janela principal, atualizada com um só item, o deixa selecionado para Instalar.
+        FecharConfig()
+        Teclas("alt+i")
+        Assert.Equal(0, Fim(p))
+        Assert.True(Esperar(Function() Rastro().Length = 1))
+        Assert.Equal({"prog1:-x"}, Rastro())
+    End Sub
+
+    <Fact>
+    Public Sub Modo_simples_Remover_nas_configuracoes_seleciona_o_seguinte_na_janela()
+        Jaws("2020", "ptb")
+        Preparar("prog1", "", "prog2", "")
+        Sql("update Config set Caixas = ?", "0")
+        Dim p As Process = Abrir()
+        AbrirConfig()
+        ' Sai prog1, o selecionado também na janela principal.
+        Teclas("Right", "alt+r")
+        Assert.True(Janela("^Yes$"))
+        Teclas("Return")
+        Assert.True(SemJanela("^Yes$"))
+        Assert.True(Voltar(Configuracoes))
+        FecharConfig()
+        Teclas("alt+i")
+        Assert.Equal(0, Fim(p))
+        Assert.True(Esperar(Function() Rastro().Length = 1))
+        Assert.Equal({"prog2:"}, Rastro())
+    End Sub
+
+    <Fact>
+    Public Sub Subpasta_marcada_sem_salvar_e_lista_sem_selecao()
+        Jaws("2020", "ptb")
+        Dim area As String = Path.Combine(Casa, "Desktop")
+        Directory.CreateDirectory(area)
+        Programa(area, "novo1")
+        Preparar("prog1", "")
+        Dim p As Process = Abrir()
+        AbrirConfig()
+        ' Subpasta marcada e não salva: Salvar fica ligado.
+        Teclas("Tab", "Tab", "Tab", "Tab", "Tab", "Tab", "Tab", "space")
+        Teclas("shift+Tab", "shift+Tab", "shift+Tab", "shift+Tab", "shift+Tab", "shift+Tab", "shift+Tab", "Right")
+        ' Um clique abaixo dos itens (a lista fica à esquerda de Novo) tira a seleção; uma tecla
+        ' na lista, sem item selecionado, não derruba o programa.
+        Clicar("^&Novo$", -100, 75)
+        Assert.True(Janela(Configuracoes))
+        Teclas("Down")
+        ' Novo copia para a pasta que está salva: ao lado do exe.
+        Teclas("alt+n")
+        Assert.True(Janela("^Selecione um ou mais"))
+        Digitar("novo1.exe")
+        Teclas("Return")
+        Assert.True(Esperar(Function() Sql("select * from Aplicativos").Count = 2))
+        Assert.Equal({"novo1.exe"}, Sql("select Path from Aplicativos where Nome = ?", "novo1"))
+        Assert.True(File.Exists(Path.Combine(Pasta, "novo1.exe")))
+        Assert.Equal({"0"}, Sql("select Pasta from Config"))
+        Assert.False(p.HasExited)
     End Sub
 
     <Fact>

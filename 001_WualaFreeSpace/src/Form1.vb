@@ -18,7 +18,7 @@ Public Class Form1
         ' If several network drives match, the last one listed wins.
         For Each drive As IO.DriveInfo In My.Computer.FileSystem.Drives
 
-            If drive.DriveType = IO.DriveType.Network Then
+            If drive.DriveType = IO.DriveType.Network AndAlso drive.IsReady Then
                 If drive.VolumeLabel.Contains("Wuala") = True Then
                     ' "W:\" becomes "W".
                     l_LetraDisco = drive.Name.Replace(":\", String.Empty)

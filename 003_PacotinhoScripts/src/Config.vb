@@ -72,6 +72,8 @@ Public Class Config
             End If
 
             Call atualizaLv(lista.Item(item).ToString.Split("|")(0))
+            ' Form1 selects the same entry if its selected item was the one removed.
+            If Form1.lv1.SelectedItems.Count = 0 Then Form1.lv1.Items(item).Selected = True
             Form1.btnInstalar.Enabled = True
             Call atualizaDadosAplicativos()
 
@@ -257,9 +259,10 @@ Public Class Config
 
     Private Function MudouAplicativos() As Boolean
 
-        ' A change counts only while a TextBox has focus. Filling the fields from the list while
-        ' the list or a button has focus therefore never enables Save.
-        If lvApp.SelectedItems.Count = 0 Or Not (TypeOf Me.ActiveControl Is TextBox) Then
+        ' A change counts only while a TextBox or a button has focus (Save, Close and New read it
+        ' after a click). Filling the fields from the list while the list has focus therefore never
+        ' enables Save.
+        If lvApp.SelectedItems.Count = 0 Or Not (TypeOf Me.ActiveControl Is TextBox Or TypeOf Me.ActiveControl Is Button) Then
             Return False
         Else
             Dim item = lvApp.SelectedIndices(0)
@@ -560,7 +563,7 @@ Public Class Config
 
         inseridos = 0
         pasta = String.Empty
-        If chkPasta.Checked Then
+        If PastaAplicativos <> String.Empty Then
             pasta = "Aplicativos\"
         End If
 
@@ -685,7 +688,7 @@ Public Class Config
     ''' </summary>
     Private Sub lvApp_PreviewKeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles lvApp.PreviewKeyDown
         Dim lv As ListView = CType(sender, ListView)
-        If btnOk.Enabled Then
+        If btnOk.Enabled And lv.SelectedItems.Count > 0 Then
             If MessageBox.Show("Deseja salvar as alterações para " & lv.Items(lv.SelectedIndices(0)).Text & "?", _
                                Form1.Text, _
                                MessageBoxButtons.YesNo, _
@@ -860,11 +863,11 @@ Public Class Config
         Dim cmd As OleDbCommand = conn.CreateCommand
         cmd.CommandText = "SELECT COUNT (*) FROM Aplicativos where Nome=?"
         cmd.Parameters.AddWithValue("@nome", lvApp.Items.Item(lvApp.SelectedIndices(0)).Text)
-        Dim result As Integer = cmd.ExecuteNonQuery()
+        Dim result As Integer = cmd.ExecuteScalar()
         Dim resp As String = String.Empty
         If result = 1 Then
             cmd.Parameters.Clear()
-            cmd.CommandText = "Select * From Applicativos "
+            cmd.CommandText = "Select * From Aplicativos "
             Dim reader As OleDbDataReader = cmd.ExecuteReader
             While reader.Read
                 resp = CType(reader.Item(item), String)

@@ -192,8 +192,14 @@ Partial Public Class Form1
                             If itemLista.Length = 3 Then InstProc.Arguments = itemLista(2)
                         End If
                         Dim Instalar As Process = Process.Start(InstProc)
-                        Instalar.WaitForInputIdle()
-                        Instalar.WaitForExit()
+                        If Instalar IsNot Nothing Then
+                            Try
+                                Instalar.WaitForInputIdle()
+                            Catch ex As InvalidOperationException
+                                ' No window to wait for (a console program, or one that already ended).
+                            End Try
+                            Instalar.WaitForExit()
+                        End If
                     End If
                 Next
                 If MsgFinal <> String.Empty Then
@@ -264,8 +270,8 @@ Partial Public Class Form1
                     .Items.Add(item)
                 End If
             Next
-            ' The first item is selected only when more than one item remains.
-            If .Items.Count > 1 Then
+            ' The first item is selected whenever an item remains.
+            If .Items.Count > 0 Then
                 .Items(0).Focused = True
                 .Items(0).Selected = True
             End If

@@ -103,6 +103,12 @@ Namespace Global.System.Data.OleDb
             Return total
         End Function
 
+        Public Function ExecuteScalar() As Object
+            Using cmd As SqliteCommand = conexao.NovoComando(CommandText, Parameters.valores)
+                Return cmd.ExecuteScalar()
+            End Using
+        End Function
+
         Public Function ExecuteReader() As OleDbDataReader
             Return New OleDbDataReader(conexao, conexao.NovoComando(CommandText, Parameters.valores))
         End Function
