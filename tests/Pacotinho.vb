@@ -290,44 +290,48 @@ Public Class Pacotinho
         Assert.Equal(0, Fim(p))
     End Sub
 
-    <Fact>
-    Public Sub Modo_simples_salva_o_parametro_com_um_clique_e_roda_o_unico_programa()
+    ' As configurações abertas no modo simples (sem caixas), com os programas dados.
+    Private Function ConfigNoModoSimples(ByVal ParamArray programas() As String) As Process
         Jaws("2020", "ptb")
-        Preparar("prog1", "")
+        Preparar(programas)
         Sql("update Config set Caixas = ?", "0")
         Dim p As Process = Abrir()
         AbrirConfig()
+        Return p
+    End Function
+
+    ' Fecha as configurações e instala o item selecionado, o único que resta: com Remover, o
+    ' programa então termina.
+    Private Sub InstalarOUnico(ByVal p As Process, ByVal rastroEsperado As String)
+        FecharConfig()
+        Teclas("alt+i")
+        Assert.Equal(0, Fim(p))
+        Assert.True(Esperar(Function() Rastro().Length = 1))
+        Assert.Equal({rastroEsperado}, Rastro())
+    End Sub
+
+    <Fact>
+    Public Sub Modo_simples_salva_o_parametro_com_um_clique_e_roda_o_unico_programa()
+        Dim p As Process = ConfigNoModoSimples("prog1", "")
         ' Lista, Nome, Local e então Parâmetro; o clique em Salvar leva o foco ao botão.
         Teclas("Right", "Tab", "Tab", "Tab", "Tab")
         Digitar("-x")
         Salvar(clicando:=True)
         Assert.Equal({"-x"}, Sql("select Parametro from Aplicativos"))
         ' A janela principal, atualizada com um só item, o deixa selecionado para Instalar.
-        FecharConfig()
-        Teclas("alt+i")
-        Assert.Equal(0, Fim(p))
-        Assert.True(Esperar(Function() Rastro().Length = 1))
-        Assert.Equal({"prog1:-x"}, Rastro())
+        InstalarOUnico(p, "prog1:-x")
     End Sub
 
     <Fact>
     Public Sub Modo_simples_Remover_nas_configuracoes_seleciona_o_seguinte_na_janela()
-        Jaws("2020", "ptb")
-        Preparar("prog1", "", "prog2", "")
-        Sql("update Config set Caixas = ?", "0")
-        Dim p As Process = Abrir()
-        AbrirConfig()
+        Dim p As Process = ConfigNoModoSimples("prog1", "", "prog2", "")
         ' Sai prog1, o selecionado também na janela principal.
         Teclas("Right", "alt+r")
         Assert.True(Janela("^Yes$"))
         Teclas("Return")
         Assert.True(SemJanela("^Yes$"))
         Assert.True(Voltar(Configuracoes))
-        FecharConfig()
-        Teclas("alt+i")
-        Assert.Equal(0, Fim(p))
-        Assert.True(Esperar(Function() Rastro().Length = 1))
-        Assert.Equal({"prog2:"}, Rastro())
+        InstalarOUnico(p, "prog2:")
     End Sub
 
     <Fact>
