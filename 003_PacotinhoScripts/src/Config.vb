@@ -710,10 +710,10 @@ Public Class Config
     Private Sub AtualizaIni()
         Call lista.Sort()
         Dim total As Integer = lista.Count
-        RemoveIniSection("Aplicativos", arquivoIni)
-        WriteINI("Aplicativos", "Total de aplicativos", total.ToString, arquivoIni)
+        RemoveIniSection(secaoAplicativos, arquivoIni)
+        WriteINI(secaoAplicativos, hKeyTotal, total.ToString, arquivoIni)
         For i As Integer = 0 To total - 1
-            WriteINI("Aplicativos", "App" & (i + 1).ToString, lista.Item(i), arquivoIni)
+            WriteINI(secaoAplicativos, "App" & (i + 1).ToString, lista.Item(i), arquivoIni)
         Next
 
     End Sub
